@@ -24,10 +24,10 @@ Partial Public Class Form1
     Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
 
-        Dim myvar As Integer
-        myvar = MsgBox("Are you sure you want to remove?", vbYesNo, "USB Security Key")
+        Dim answer As Integer
+        answer = MsgBox("Are you sure you want to remove?", vbYesNo, "USB Security Key")
 
-        If myvar = vbYes Then
+        If answer = vbYes Then
             ' The first failing delete skips every later one, and files already removed stay
             ' removed. The error is shown and the form stays open.
             Try
